@@ -43,7 +43,7 @@ Public Class check
                     If regid <> "" Then
                         cid = CInt(regid)
                         count = count + 1
-                        wb.Navigate("http://www.elrirel.co.uk/hidden/solution.php?id=" & regid)
+                        wb.Navigate(ConfigurationManager.AppSettings("server") & "solution.php?id=" & regid)
                         Exit Sub
                     End If
                 Next
@@ -60,7 +60,7 @@ Public Class check
     End Sub
 
     Private Sub wb_DocumentCompleted(ByVal sender As System.Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles wb.DocumentCompleted
-        If wb.DocumentTitle = "Solution" Then
+        If wb.Document.Title = "Solution" Then
             ProgressBar.Visible = True
             ProgressBar.Value = (count / total) * 100
 
@@ -129,7 +129,7 @@ nohurry:
                             If found = True Then
                                 cid = CInt(regid)
                                 count = count + 1
-                                wb.Navigate("http://www.elrirel.co.uk/hidden/solution.php?id=" & regid)
+                                wb.Navigate(ConfigurationManager.AppSettings("server") & "solution.php?id=" & regid)
                                 Exit Sub
                             End If
                         End If

@@ -1,0 +1,60 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class view
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.title = New System.Windows.Forms.Label
+        Me.wb = New System.Windows.Forms.WebBrowser
+        Me.SuspendLayout()
+        '
+        'title
+        '
+        Me.title.Dock = System.Windows.Forms.DockStyle.Top
+        Me.title.Location = New System.Drawing.Point(0, 0)
+        Me.title.Name = "title"
+        Me.title.Size = New System.Drawing.Size(642, 29)
+        Me.title.TabIndex = 0
+        '
+        'wb
+        '
+        Me.wb.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.wb.Location = New System.Drawing.Point(0, 29)
+        Me.wb.MinimumSize = New System.Drawing.Size(20, 20)
+        Me.wb.Name = "wb"
+        Me.wb.Size = New System.Drawing.Size(642, 417)
+        Me.wb.TabIndex = 1
+        '
+        'view
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(642, 446)
+        Me.Controls.Add(Me.wb)
+        Me.Controls.Add(Me.title)
+        Me.Name = "view"
+        Me.Text = "View Solution"
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents title As System.Windows.Forms.Label
+    Friend WithEvents wb As System.Windows.Forms.WebBrowser
+End Class

@@ -1,0 +1,3 @@
+Public Class view
+
+End Class
