@@ -198,7 +198,7 @@ nohurry:
         If ListView.SelectedItems.Count > 0 Then
             If ListView.SelectedItems(0).SubItems(2).Text = "A solution has been identified for this problem" Then
                 Dim solution As String = ListView.SelectedItems(0).SubItems(4).Text
-                view.wb.DocumentText = "<html><body>" & solution & "</body></html>"
+                view.wb.DocumentText = "<html><body>" & Net.WebUtility.HtmlEncode(Net.WebUtility.HtmlDecode(solution)) & "</body></html>"
                 view.title.Text = "Solution for an error with " & ListView.SelectedItems(0).SubItems(0).Text & " that occurred on " & ListView.SelectedItems(0).SubItems(1).Text
                 view.ShowDialog()
             Else

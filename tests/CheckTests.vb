@@ -17,7 +17,7 @@ Public Class CheckTests
     Public Sub New()
         Environment.SetEnvironmentVariable("MONO_BROWSER_ENGINE", "webkit")
         IO.File.WriteAllLines(records, {"1" & vbTab & "Alpha" & vbTab & "14/03/2008" & vbTab & "no solution",
-                                        "2" & vbTab & "Beta" & vbTab & "02/11/2007" & vbTab & "Update <B>Beta</B>.",
+                                        "2" & vbTab & "Beta" & vbTab & "02/11/2007" & vbTab & "Update <B>Beta</B> &amp; restart.",
                                         "3" & vbTab & "Gamma" & vbTab & "25/12/2007" & vbTab & "Restart Gamma."})
         Dim port As Integer = New Uri(ConfigurationManager.AppSettings("server")).Port
         server = Process.Start("mono", String.Format("""{0}"" {1} ""{2}""", IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "server.exe"), port, records))
@@ -97,7 +97,7 @@ Public Class CheckTests
         WaitFor(Function() list.Items.Count = 1)
         list.Items(0).Selected = True
         Press("btn_view")
-        Assert.Equal({"Solution for an error with Beta that occurred on 02/11/2007|<html><body>Update <B>Beta</B>.</body></html>"}, shown)
+        Assert.Equal({"Solution for an error with Beta that occurred on 02/11/2007|<html><body>Update &lt;B&gt;Beta&lt;/B&gt; &amp; restart.</body></html>"}, shown)
     End Sub
 
     <Fact>

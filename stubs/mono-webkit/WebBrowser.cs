@@ -24,7 +24,7 @@ namespace Mono.WebKit
 
         public bool Load(IntPtr handle, int width, int height)
         {
-            screen = new Label { Dock = DockStyle.Fill, Text = InnerText };
+            screen = new Label { Dock = DockStyle.Fill, UseMnemonic = false, Text = InnerText };
             Control.FromHandle(handle).Controls.Add(screen);
             return true;
         }

@@ -2,7 +2,7 @@
 ' Usage: server <port> [records file]. Listens on 127.0.0.1 and answers GET /hidden/solution.php?id=N with a page
 ' titled Solution: <PRODUCT>..</PRODUCT><DATE>..</DATE><SOLUTION>..</SOLUTION> for a known id, "not found" else.
 ' The records file (solutions.txt beside the program by default) holds one record a line, fields split by tabs:
-' id, product, date (dd/mm/yyyy), solution HTML or "no solution". It is read anew on every request.
+' id, product, date (dd/mm/yyyy), solution text or "no solution". It is read anew on every request.
 Module server
     Sub Main(ByVal args() As String)
         Dim records As String = If(args.Length > 1, args(1), IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "solutions.txt"))
