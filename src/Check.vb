@@ -24,6 +24,9 @@ Public Class check
         Try
             conf_section = Registry.CurrentUser.OpenSubKey("Software", True)
             conf_file = conf_section.CreateSubKey("ElriRel\Error")
+            conf_file.Close()
+            conf_section.Close()
+            If configloc IsNot Nothing Then configloc.Close()
             configloc = Registry.CurrentUser.OpenSubKey("Software\ElriRel\Error", True)
         Catch ex As Exception
             error_report.errors.handle_error(ex, Application.ProductName, Application.ProductVersion, "Error creating configuration folder.")

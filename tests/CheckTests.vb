@@ -6,7 +6,11 @@ Public Class CheckTests
 
     Private Const researched As String = "This problem is being researched"
     Private Const solved As String = "A solution has been identified for this problem"
-    Private ReadOnly key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\ElriRel\Error")
+    Private ReadOnly Property key As RegistryKey ' opened anew each time: under mono, the form's closing of its handles ends every handle to the key
+        Get
+            Return Registry.CurrentUser.CreateSubKey("Software\ElriRel\Error")
+        End Get
+    End Property
     Private ReadOnly saved As Object = key.GetValue("ids")
     Private ReadOnly records As String = IO.Path.GetTempFileName()
     Private ReadOnly server As Process
