@@ -30,7 +30,7 @@ Public Class check
             configloc = Registry.CurrentUser.OpenSubKey("Software\ElriRel\Error", True)
         Catch ex As Exception
             error_report.errors.handle_error(ex, Application.ProductName, Application.ProductVersion, "Error creating configuration folder.")
-            If MessageBox.Show("Error creating configuration folder. " & ex.Message & Chr(13) & Chr(10) & "Do you want to shut down " & Application.ProductName, "Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = MsgBoxResult.Yes Then
+            If MessageBox.Show("Error creating configuration folder. " & ex.Message & vbCrLf & "Do you want to shut down " & Application.ProductName, "Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = MsgBoxResult.Yes Then
                 Application.Exit()
             End If
             Exit Sub
@@ -55,7 +55,7 @@ Public Class check
 
         Catch ex As Exception
             error_report.errors.handle_error(ex, Application.ProductName, Application.ProductVersion, "Error creating configuration file.")
-            If MessageBox.Show("Error creating configuration file. " & ex.Message & Chr(13) & Chr(10) & "Do you want to shut down " & Application.ProductName, "Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = MsgBoxResult.Yes Then
+            If MessageBox.Show("Error creating configuration file. " & ex.Message & vbCrLf & "Do you want to shut down " & Application.ProductName, "Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = MsgBoxResult.Yes Then
                 Application.Exit()
             End If
         End Try
@@ -115,7 +115,7 @@ Public Class check
                 End If
             Catch ex As Exception
                 error_report.errors.handle_error(ex, Application.ProductName, Application.ProductVersion, "Error processing solution.")
-                If MessageBox.Show("Error processing solution. " & ex.Message & Chr(13) & Chr(10) & "Do you want to shut down " & Application.ProductName, "Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = MsgBoxResult.Yes Then
+                If MessageBox.Show("Error processing solution. " & ex.Message & vbCrLf & "Do you want to shut down " & Application.ProductName, "Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = MsgBoxResult.Yes Then
                     Application.Exit()
                 End If
             End Try
@@ -141,7 +141,7 @@ nohurry:
                 ProgressBar.Visible = False
             Catch ex As Exception
                 error_report.errors.handle_error(ex, Application.ProductName, Application.ProductVersion, "Error searching for next solution.")
-                If MessageBox.Show("Error searching for next solution. " & ex.Message & Chr(13) & Chr(10) & "Do you want to shut down " & Application.ProductName, "Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = MsgBoxResult.Yes Then
+                If MessageBox.Show("Error searching for next solution. " & ex.Message & vbCrLf & "Do you want to shut down " & Application.ProductName, "Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = MsgBoxResult.Yes Then
                     Application.Exit()
                 End If
             End Try
@@ -187,7 +187,7 @@ nohurry:
             End If
         Catch ex As Exception
             error_report.errors.handle_error(ex, Application.ProductName, Application.ProductVersion, "Error removing solution.")
-            If MessageBox.Show("Error removing solution. " & ex.Message & Chr(13) & Chr(10) & "Do you want to shut down " & Application.ProductName, "Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = MsgBoxResult.Yes Then
+            If MessageBox.Show("Error removing solution. " & ex.Message & vbCrLf & "Do you want to shut down " & Application.ProductName, "Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = MsgBoxResult.Yes Then
                 Application.Exit()
             End If
         End Try
