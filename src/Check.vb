@@ -213,7 +213,7 @@ nohurry:
     End Sub
 
     Private Sub ListView_ColumnClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles ListView.ColumnClick
-        Dim clickedCol As ColumnHeader = CType(Me.ListView.Columns(e.Column), ColumnHeader)
+        Dim clickedCol As ColumnHeader = Me.ListView.Columns(e.Column)
         Dim newSortingOrder As SortOrder
         If (m_SortingColumn Is Nothing) Then
             newSortingOrder = SortOrder.Ascending
