@@ -81,7 +81,7 @@ Public Class check
                     If x > -1 And y > -1 Then
                         product = Mid(wbhtml, x + 10, y - (x + 9))
                     Else
-                        GoTo nohurry
+                        GoTo next_id
                     End If
 
                     Dim edate As String = ""
@@ -90,7 +90,7 @@ Public Class check
                     If x > -1 And y > -1 Then
                         edate = Mid(wbhtml, x + 7, y - (x + 6))
                     Else
-                        GoTo nohurry
+                        GoTo next_id
                     End If
 
                     solution = ""
@@ -99,7 +99,7 @@ Public Class check
                     If x > -1 And y > -1 Then
                         solution = Mid(wbhtml, x + 11, y - (x + 10))
                     Else
-                        GoTo nohurry
+                        GoTo next_id
                     End If
 
                     Dim lvItem As ListViewItem = New ListViewItem(product)
@@ -120,7 +120,7 @@ Public Class check
                 End If
             End Try
 
-nohurry:
+next_id:
             Try
                 Dim regids() As String = configloc.GetValue("ids")
                 Dim found As Boolean = False
